@@ -6,7 +6,7 @@ Imports Microsoft.Win32
 
 Module Module1
     Dim ipath As String = "C:\Program Files\Xenon\"
-    Dim shObj As Object = Activator.CreateInstance(Type.GetTypeFromProgID("Shell.Application"))
+    Dim shObj As Object = CreateObject("Shell.Application")
     Sub Main()
         Form1.Hide()
         ' Any failing step is skipped and the next one runs, so an existing Start-menu folder or a
