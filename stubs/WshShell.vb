@@ -1,0 +1,22 @@
+' Stands in for Windows Script Host's WScript.Shell COM object off Windows, with only what Module1 calls.
+<ProgId("WScript.Shell")>
+Public Class WshShell
+    Public Function SpecialFolders(name As String) As String
+        Return Environment.GetFolderPath([Enum].Parse(GetType(Environment.SpecialFolder), name))
+    End Function
+
+    Public Function CreateShortcut(path As String) As WshShortcut
+        Return New WshShortcut With {.Path = path}
+    End Function
+End Class
+
+Public Class WshShortcut
+    Public Path, Arguments, Description, TargetPath, WorkingDirectory As String
+    Public WindowStyle As Integer
+
+    ' A text file that lists the values stands in for the binary .lnk format.
+    Public Sub Save()
+        IO.File.WriteAllLines(Path, {"TargetPath=" & TargetPath, "Arguments=" & Arguments, "Description=" & Description,
+            "WindowStyle=" & WindowStyle, "WorkingDirectory=" & WorkingDirectory})
+    End Sub
+End Class
