@@ -2,23 +2,16 @@
 Partial Class Form1
     Inherits System.Windows.Forms.Form
 
-    <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Me.TextBox2 = New System.Windows.Forms.TextBox()
         Me.Button1 = New System.Windows.Forms.Button()
-        Me.SuspendLayout()
         Me.TextBox2.Location = New System.Drawing.Point(12, 12)
-        Me.TextBox2.Name = "TextBox2"
         Me.Button1.Location = New System.Drawing.Point(12, 40)
-        Me.Button1.Name = "Button1"
         Me.Button1.Text = "Install"
         Me.ClientSize = New System.Drawing.Size(260, 75)
         Me.Controls.Add(Me.TextBox2)
         Me.Controls.Add(Me.Button1)
-        Me.Name = "Form1"
         Me.Text = "Setup (1 = full install)"
-        Me.ResumeLayout(False)
-        Me.PerformLayout()
     End Sub
 
     Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
