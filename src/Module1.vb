@@ -23,7 +23,7 @@ Module Module1
         MkDir("C:\Users\" & Environment.GetEnvironmentVariable("USERNAME") + "\Xenon\")
         ' Only text numerically equal to 1 selects the full install; any other value falls through
         ' to the compiler-only steps below.
-        If Form1.TextBox2.Text = 1 Then
+        If Val(Form1.TextBox2.Text) = 1 Then
             My.Computer.FileSystem.WriteAllBytes(ipath + "Xenon32.exe", My.Resources.Xenon, False)
             My.Computer.FileSystem.WriteAllBytes(ipath + "rpc.runtimeconfig.json", My.Resources.rpc_runtimeconfig, False)
             My.Computer.FileSystem.WriteAllBytes(ipath + "xerpc.exe", My.Resources.xerpc, False)

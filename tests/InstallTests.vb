@@ -17,7 +17,7 @@ Public Class InstallTests
 
     <Fact>
     Sub CompilerAndRuntimeOnly()
-        Dim root = Install("2"), dir = root & Ipath
+        Dim root = Install("x"), dir = root & Ipath
         Assert.True(File.Exists(dir & "XSCC.exe"))
         Assert.False(File.Exists(dir & "Xenon32.exe"))
         Assert.True(File.Exists(dir & "Runtime/runtime-placeholder.txt"))
