@@ -9,9 +9,9 @@ Module Module1
     Dim shObj As Object = CreateObject("Shell.Application")
     Sub Main()
         Form1.Hide()
-        ' Any failing step is skipped and the next one runs, so an existing Start-menu folder or a
+        ' A failing step stops the install at Failed, but an existing Start-menu folder or a
         ' missing file does not stop the install.
-        On Error Resume Next
+        On Error GoTo Failed
         ' Removes any earlier install so every bundled file is written fresh.
         If My.Computer.FileSystem.DirectoryExists(ipath) = True Then
             My.Computer.FileSystem.DeleteDirectory(ipath, FileIO.DeleteDirectoryOption.DeleteAllContents)
@@ -79,6 +79,11 @@ Module Module1
         UnZip(ipath, ipath + "rpc_launcher.zip")
         Kill(ipath + "Data.zip")
         MsgBox("Installed the XenonScript Command Line Compiler and runtime files on your device.", MsgBoxStyle.OkOnly, "Success!")
+        End
+Failed:
+        ' 53, 91: a missing file or archive; 75 (by text: Mono says 57): the folder exists.
+        If Err.Number = 53 Or Err.Number = 91 Or Err.Description = ErrorToString(75) Then Resume Next
+        MsgBox(Err.Description, MsgBoxStyle.Critical, "Failed!")
         End
     End Sub
 

@@ -24,15 +24,21 @@ Public Class InstallTests
         Assert.Contains("TargetPath=" & Ipath & "XSCC.exe", File.ReadAllText(root & Menu & "XSCC.lnk"))
     End Sub
 
-    ' Starts the setup in a new empty folder, types the choice, presses Install and confirms the message box.
-    Private Shared Function Install(choice As String) As String
+    <Fact>
+    Sub WriteErrorStopsInstall()
+        Install("1", "XSCC.exe")
+    End Sub
+
+    ' Starts the setup in a new folder, types the choice, presses Install and confirms the message box.
+    Private Shared Function Install(choice As String, Optional blocked As String = "") As String
         Dim dir = Directory.CreateTempSubdirectory().FullName
+        If blocked <> "" Then Directory.CreateDirectory(dir & "/" & Ipath & blocked)
         Dim setup = Process.Start(New ProcessStartInfo("mono", Path.Combine(Repo, "src/bin/Debug/net48/Setup.exe")) With {.WorkingDirectory = dir})
         Dim form = Find("^Setup")
         X("windowfocus --sync " & form)
         X("type " & choice)
         X($"mousemove --window {form} 40 50 click 1")
-        X("windowfocus --sync " & Find("^Success!$"))
+        X("windowfocus --sync " & Find(If(blocked = "", "^Success!$", "^Failed!$")))
         X("key Return")
         If Not setup.WaitForExit(20000) Then setup.Kill()
         Return dir & "/"
