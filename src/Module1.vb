@@ -36,7 +36,6 @@ Module Module1
             MkDir("C:\ProgramData\Microsoft\Windows\Start Menu\Programs\Xenon\XenonScript\")
 
             Dim WshShell = CreateObject("WScript.Shell")
-            Dim DesktopPath = WshShell.SpecialFolders("Desktop")
 
             Dim Shortcut = WshShell.CreateShortcut("C:\ProgramData\Microsoft\Windows\Start Menu\Programs\Xenon\XenonScript\XenonScript.lnk")
             'you can add whatever arguments you wish to launch the application with here
@@ -64,7 +63,6 @@ Module Module1
         My.Computer.FileSystem.WriteAllBytes(ipath + "data.zip", My.Resources.data, False)
 
         Dim WshShell1 = CreateObject("WScript.Shell")
-        Dim DesktopPath1 = WshShell1.SpecialFolders("Desktop")
 
         Dim Shortcut1 = WshShell1.CreateShortcut("C:\ProgramData\Microsoft\Windows\Start Menu\Programs\Xenon\XenonScript\XSCC.lnk")
         'you can add whatever arguments you wish to launch the application with here

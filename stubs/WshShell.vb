@@ -1,10 +1,6 @@
 ' Stands in for Windows Script Host's WScript.Shell COM object off Windows, with only what Module1 calls.
 <ProgId("WScript.Shell")>
 Public Class WshShell
-    Public Function SpecialFolders(name As String) As String
-        Return Environment.GetFolderPath([Enum].Parse(GetType(Environment.SpecialFolder), name))
-    End Function
-
     Public Function CreateShortcut(path As String) As WshShortcut
         Return New WshShortcut With {.Path = path}
     End Function
