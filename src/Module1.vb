@@ -86,13 +86,13 @@ Failed:
     End Sub
 
     ''' <summary>
-    ''' p is the destination folder and z the archive; both must already exist for Shell NameSpace
+    ''' folder is the destination and zipFile the archive; both must already exist for Shell NameSpace
     ''' to open them.
     ''' </summary>
-    Public Sub UnZip(p, z)
-        Dim pt = shObj.NameSpace(p)
-        Dim zp = shObj.NameSpace(z)
+    Public Sub UnZip(folder, zipFile)
+        Dim target = shObj.NameSpace(folder)
+        Dim archive = shObj.NameSpace(zipFile)
         ' Option 4 suppresses the Shell progress dialog while files are extracted.
-        pt.CopyHere(zp.Items, 4)
+        target.CopyHere(archive.Items, 4)
     End Sub
 End Module
