@@ -35,25 +35,25 @@ Public Class InstallTests
         If blocked <> "" Then Directory.CreateDirectory(dir & "/" & Ipath & blocked)
         Dim setup = Process.Start(New ProcessStartInfo("mono", Path.Combine(Repo, "src/bin/Debug/net48/Setup.exe")) With {.WorkingDirectory = dir})
         Dim form = Find("^Setup")
-        X("windowfocus --sync " & form)
-        X("type " & choice)
-        X($"mousemove --window {form} 40 50 click 1")
-        X("windowfocus --sync " & Find(If(blocked = "", "^Success!$", "^Failed!$")))
-        X("key Return")
+        Xdotool("windowfocus --sync " & form)
+        Xdotool("type " & choice)
+        Xdotool($"mousemove --window {form} 40 50 click 1")
+        Xdotool("windowfocus --sync " & Find(If(blocked = "", "^Success!$", "^Failed!$")))
+        Xdotool("key Return")
         If Not setup.WaitForExit(20000) Then setup.Kill()
         Return dir & "/"
     End Function
 
     Private Shared Function Find(name As String) As String
         For i = 1 To 40
-            Dim found = X($"search --onlyvisible --name ""{name}""")
+            Dim found = Xdotool($"search --onlyvisible --name ""{name}""")
             If found <> "" Then Return found.Split(vbLf)(0)
             Threading.Thread.Sleep(500)
         Next
         Throw New TimeoutException(name)
     End Function
 
-    Private Shared Function X(args As String) As String
+    Private Shared Function Xdotool(args As String) As String
         Dim p = Process.Start(New ProcessStartInfo("timeout", "10 xdotool " & args) With {.RedirectStandardOutput = True})
         Dim output = p.StandardOutput.ReadToEnd()
         p.WaitForExit()
